@@ -30,7 +30,7 @@ Module Module1
         Console.WriteLine("Do you want to see XML file (y|n)?")
         oKey = Console.ReadKey(True)
         ' Only a lowercase y opens the file, in the program registered for .xml files.
-        If (oKey.KeyChar = "y") Then Process.Start("D:\Notes.xml")
+        If (oKey.KeyChar = "y") Then Process.Start(New ProcessStartInfo("D:\Notes.xml") With {.UseShellExecute = True})
 
         oMyData = Nothing
         oMyData = New MyData()

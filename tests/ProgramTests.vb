@@ -6,8 +6,9 @@ Imports Xunit
 Public Class ProgramTests
 
     ' Starts the built program in a terminal in the given folder, with stubs/ first on PATH,
-    ' types the answer at the prompt and a key at the end, and returns what the terminal shows.
-    Private Shared Function RunProgram(folder As String, answer As String) As String
+    ' types the answer at the prompt and a key once the end and all that is awaited are shown, and
+    ' returns what the terminal shows.
+    Private Shared Function RunProgram(folder As String, answer As String, ParamArray awaited As String()) As String
         Dim program As String = GetType(MyData).Assembly.Location
         Dim stubs As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../stubs"))
         Dim info As New ProcessStartInfo("script", {"-qec", "dotnet '" & program & "'", "/dev/null"})
@@ -28,17 +29,17 @@ Public Class ProgramTests
                                                  End SyncLock
                                              End Sub
             p.BeginOutputReadLine()
-            Dim typeAt As Action(Of String, String) =
-                Sub(prompt, key)
+            Dim typeAt As Action(Of String, String()) =
+                Sub(key, prompts)
                     Dim waited As Stopwatch = Stopwatch.StartNew()
-                    Do Until snapshot().Contains(prompt) OrElse waited.Elapsed.TotalSeconds > 30
+                    Do Until prompts.All(Function(prompt) snapshot().Contains(prompt)) OrElse waited.Elapsed.TotalSeconds > 30
                         Threading.Thread.Sleep(50)
                     Loop
                     p.StandardInput.Write(key)
                     p.StandardInput.Flush()
                 End Sub
-            typeAt("(y|n)?", answer)
-            typeAt("Press any key", "x")
+            typeAt(answer, {"(y|n)?"})
+            typeAt("x", awaited.Append("Press any key").ToArray())
             Assert.True(p.WaitForExit(30000), snapshot())
             p.WaitForExit()
         End Using
@@ -80,6 +81,13 @@ Public Class ProgramTests
         Assert.Contains("Version: 1.0", shown)
         Assert.DoesNotContain("ID: ", shown)
         Assert.Contains("Press any key to exit.", shown)
+    End Sub
+
+    <Fact>
+    Public Sub AnsweringYShowsTheXmlFileAndGoesOn()
+        Dim shown As String = RunProgram(NewFolder(), "y", "</MyData>")
+        Assert.Contains("<Note ID=""13"">M</Note>", shown)
+        AssertAllNotesListed(shown)
     End Sub
 
 End Class
