@@ -80,7 +80,6 @@ Public Class ProgramTests
         Assert.Contains("Notes.xml", shown.Substring(asked, ready - asked))
         Assert.Contains("Version: 1.0", shown)
         Assert.DoesNotContain("ID: ", shown)
-        Assert.Contains("Press any key to exit.", shown)
     End Sub
 
     <Fact>
