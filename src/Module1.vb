@@ -9,10 +9,6 @@ Module Module1
         Dim oNote       As Note = Nothing
         Dim oKey        As ConsoleKeyInfo = Nothing
 
-        oMyData = Nothing
-        oNote = Nothing
-        oKey = Nothing
-
         oMyData = New MyData()
 
         For i As Integer = 1 To 26
